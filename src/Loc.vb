@@ -122,6 +122,7 @@ Public Class Loc
 
 #Region "Funkcje"
     Public Const Funckje_MaxIlosc As Int32 = 12
+    Public Const FunCount As Int32 = Funckje_MaxIlosc + 1
     Public Enum FunctionTypes
         Off
         OnOff

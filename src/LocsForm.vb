@@ -340,6 +340,91 @@ Public Class LocsForm
         End Try
     End Sub
 
+    Private Sub Loc0Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(0)
+    End Sub
+
+    Private Sub Loc1Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(1)
+    End Sub
+
+    Private Sub Loc2Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(2)
+    End Sub
+
+    Private Sub Loc3Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(3)
+    End Sub
+
+    Private Sub Loc4Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(4)
+    End Sub
+
+    Private Sub Loc5Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(5)
+    End Sub
+
+    Private Sub Loc6Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(6)
+    End Sub
+
+    Private Sub Loc7Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(7)
+    End Sub
+
+    Private Sub Loc8Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(8)
+    End Sub
+
+    ''' <summary>
+    ''' Toggles function nr of the selected loc. The button colour follows through SetFunc.
+    ''' </summary>
+    Private Sub SwitchFunction(ByVal nr As Int32)
+        If m_InfoFromServer Then Exit Sub
+
+        Try
+            Dim l As Loc = GetCurrLoc()
+            If l IsNot Nothing Then
+                l(nr) = Not l(nr)
+                l.SendToServer()
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Up and Down move the selection, Left and Right move the speed bar by one step.
+    ''' </summary>
+    Private Sub Form1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+        Dim i As Int32
+        Select Case e.KeyCode
+            Case Keys.Up, Keys.Down
+                i = GetCurrNr()
+                If e.KeyCode = Keys.Up Then i -= 1 Else i += 1
+                If i >= 0 AndAlso i < Me.LocListView.Items.Count Then
+                    Me.LocListView.SelectedItems.Clear()
+                    Me.LocListView.Items(i).Selected = True
+                End If
+            Case Keys.Left
+                If TrackBar.Value > TrackBar.Minimum Then TrackBar.Value -= 1
+            Case Keys.Right
+                If TrackBar.Value < TrackBar.Maximum Then TrackBar.Value += 1
+            Case Else
+                Exit Sub
+        End Select
+        e.Handled = True
+    End Sub
+
+    ''' <summary>
+    ''' An arrow key on a focused button would only move the focus, so it goes to KeyDown first.
+    ''' </summary>
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+        Dim e As New KeyEventArgs(keyData)
+        OnKeyDown(e)
+        Return e.Handled OrElse MyBase.ProcessDialogKey(keyData)
+    End Function
+
     Private Sub LocSpeed0Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LocSpeed0Button.Click
         ' Sends nothing itself. The value change raises TrackBar_ValueChanged, which sends speed
         ' 0.

@@ -361,6 +361,86 @@ Partial Public Class LocsForm2
     End Sub
 
 
+    Private Sub Loc0Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(0)
+    End Sub
+
+    Private Sub Loc1Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(1)
+    End Sub
+
+    Private Sub Loc2Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(2)
+    End Sub
+
+    Private Sub Loc3Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(3)
+    End Sub
+
+    Private Sub Loc4Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(4)
+    End Sub
+
+    Private Sub Loc5Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(5)
+    End Sub
+
+    Private Sub Loc6Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(6)
+    End Sub
+
+    Private Sub Loc7Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(7)
+    End Sub
+
+    Private Sub Loc8Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SwitchFunction(8)
+    End Sub
+
+    ''' <summary>
+    ''' Toggles function nr of the loc on display. The button colour follows through SetFunc.
+    ''' </summary>
+    Private Sub SwitchFunction(ByVal nr As Integer)
+        If m_InfoFromServer Then Exit Sub
+        Try
+            Dim myLoc As Loc = CurrLoc
+            If myLoc IsNot Nothing Then
+                myLoc(nr) = Not myLoc(nr)
+                myLoc.SendToServer()
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Left and Right show the previous and next loc, Up and Down change the speed by one step.
+    ''' </summary>
+    Private Sub Form1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+        Select Case e.KeyCode
+            Case Keys.Left
+                LocPrev_Button_Click(sender, e)
+            Case Keys.Right
+                LocNext_Button_Click(sender, e)
+            Case Keys.Up
+                SpeedUp_Button_Click(sender, e)
+            Case Keys.Down
+                SpeedDown_Button_Click(sender, e)
+            Case Else
+                Exit Sub
+        End Select
+        e.Handled = True
+    End Sub
+
+    ''' <summary>
+    ''' An arrow key on a focused button would only move the focus, so it goes to KeyDown first.
+    ''' </summary>
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+        Dim e As New KeyEventArgs(keyData)
+        OnKeyDown(e)
+        Return e.Handled OrElse MyBase.ProcessDialogKey(keyData)
+    End Function
+
     Private Sub LocSpeed0Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LocSpeed0Button.Click
         If m_InfoFromServer Then Exit Sub
         Try

@@ -19,10 +19,31 @@ Partial Class SRCPBus
     Private InfoThread As System.Threading.Thread
     'do komunikacji z wątkiem InfoThread
     Private ReadOnly InfoQueue As New Queue(50, 5)
+    ' Taken on the form thread, since My.Forms holds a separate StartForm for each thread.
+    Private ReadOnly StartForm As Form = My.Forms.StartForm
 
     Public Sub New(ByVal Engine As Engine, ByVal cfgProfile As CfgProfile)
         Me.Engine = Engine
         Me.Profile = cfgProfile
+    End Sub
+
+    'Metoda łączy kanał poleceń i kanał informacyjny SRCP
+    Public Sub Connect()
+        MainChannel = New TcpChannel(Me, False)
+        ' The greeting line names the server's extensions; VELVATOR announces the loc pictures.
+        IsVelvatorExtOn = InStr(MainChannel.ReadLine(), "VELVATOR", CompareMethod.Text) > 0
+        MainChannel.SendAndRead("SET PROTOCOL SRCP 0.8")
+        MainChannel.SendAndRead("SET CONNECTIONMODE SRCP COMMAND")
+        MainChannel.SendAndRead("GO")
+        Dim ans As AnswerPacket = Nothing
+        MainChannel.SendAndRead("GET " & Profile.BusNumber_GL & " DESCRIPTION", ans)
+        Descr_Decode(ans)
+
+        InfoChannel = New InfoClass(Me)
+        InfoChannel.Connect()
+        InfoThread = New System.Threading.Thread(AddressOf InfoChannel.ThreadProc)
+        InfoThread.IsBackground = True
+        InfoThread.Start()
     End Sub
 
     'Metoda rozłącza kanał SRCP
@@ -180,7 +201,7 @@ Partial Class SRCPBus
         End SyncLock
         Dim Form As Form = Engine.ActiveForm
         ' When no form is active, packets are posted to the start form instead.
-        If Form Is Nothing Then Form = My.Forms.StartForm
+        If Form Is Nothing Then Form = StartForm
 
         'wywołanie przez kolejkę asynchroniczną w wątku formy
         '(InvokeRequired nie wymagane, asynch nie czeka na zakończenie wywoływanej
@@ -426,6 +447,8 @@ Partial Class SRCPBus
                     If Not Kanal.Read(ans, TcpChannel.AnswerPacket.INFO_BRAKPOLACZENIA) Then Exit Do
                     Bus.Info_DodajDoKolejki(ans)
                 Loop
+            Catch ex As Exception When Konczymy
+                ' Disconect closed the socket under the blocked Read, so the thread ends quietly.
             Finally
                 Disconect()
             End Try
@@ -435,6 +458,56 @@ Partial Class SRCPBus
 
 #Region "Asynchroniczne przetwarzanie kolejki"
     Private Delegate Sub InvokeDelegate()
+
+    'Przetwarzanie pakietów z kolejki w wątku formy
+    Private Sub PrzetworzPakiety()
+        SyncLock InfoQueue.SyncRoot
+            Do While InfoQueue.Count > 0
+                Dim odp As AnswerPacket = CType(InfoQueue.Dequeue(), AnswerPacket)
+                ' Word 1 is the code, word 2 INFO, word 3 the bus and word 4 the device type.
+                Dim slowa() As String = odp.Buf.Split(New Char() {" "c})
+                If slowa.GetUpperBound(0) < 5 OrElse slowa(2) <> "INFO" OrElse slowa(3) <> Profile.BusNumber_GL.ToString() Then Continue Do
+                Select Case slowa(4)
+                    Case "DESCRIPTION"
+                        Descr_Decode(slowa)
+                    Case "POWER"
+                        Engine.m_PowerOn = (slowa(5) = "ON")
+                        Engine.OnPowerOnChanged(Me, EventArgs.Empty)
+                    Case "GL"
+                        ' <time> 100 INFO <bus> GL <addr> <drivemode> <V> <V_max> <f0> ... <fn>
+                        If slowa(1) <> "100" OrElse slowa.GetUpperBound(0) < 8 Then Exit Select
+                        Dim l As Loc = Nothing
+                        For Each q As Loc In Engine.Locs
+                            If q.Address = CInt(slowa(5)) Then l = q : Exit For
+                        Next
+                        If l Is Nothing Then
+                            l = New Loc()
+                            l.Address = CInt(slowa(5))
+                            l.Name = "Loc " & slowa(5)
+                            SortInLoc(l)
+                        End If
+                        ' The echo of an older state must not undo the user's own recent change.
+                        If Now.Subtract(l.LastUserChangeTime).TotalSeconds < Profile.IgnoreLocGLInfoFromServer_InSeconds Then Exit Select
+
+                        l.BeginChangesFromServer()
+                        If slowa(6) = "2" Then
+                            l.LocStop = True
+                        Else
+                            l.LocStop = False
+                            l.DirectionForward = (slowa(6) = "1")
+                        End If
+                        l.SpeedMax = CInt(slowa(8))
+                        l.Speed = CInt(slowa(7))
+                        ' A function the server reports becomes OnOff, which enables its button.
+                        For i As Integer = 0 To Math.Min(slowa.GetUpperBound(0) - 9, Loc.Funckje_MaxIlosc)
+                            l(i) = (slowa(9 + i) = "1")
+                            If l.FunctionType(i) = Loc.FunctionTypes.Off Then l.FunctionType(i) = Loc.FunctionTypes.OnOff
+                        Next
+                        l.EndChangesFromServer()
+                End Select
+            Loop
+        End SyncLock
+    End Sub
 
 #End Region
 
