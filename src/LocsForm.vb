@@ -400,6 +400,8 @@ Public Class LocsForm
         Dim i As Int32
         Select Case e.KeyCode
             Case Keys.Up, Keys.Down
+                ' A focused list moves its own selection.
+                If Me.LocListView.ContainsFocus Then Exit Sub
                 i = GetCurrNr()
                 If e.KeyCode = Keys.Up Then i -= 1 Else i += 1
                 If i >= 0 AndAlso i < Me.LocListView.Items.Count Then

@@ -67,9 +67,10 @@ Public Class StartForm
         Engine.ActiveForm = Me
 
         ' Binding the list raises SelectedIndexChanged, which writes the selection into
-        ' Engine.ActiveEngine.CurrentProfile.
+        ' Engine.ActiveEngine.CurrentProfile, so the loaded current profile is taken first.
+        Dim prof As CfgProfile = eng.CurrentProfile
         ProfilesListBox.DataSource = eng.Profiles
-        ProfilesListBox.SelectedItem = eng.CurrentProfile
+        ProfilesListBox.SelectedItem = prof
     End Sub
 
 #End Region

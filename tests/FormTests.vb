@@ -60,15 +60,19 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub TheProfilesWindowListsTheFilesProfilesAndTheSelectedOneFillsTheParameters()
+    Public Sub TheProfilesWindowShowsTheFilesProfilesAndCurrentOneAndTheSelectedOneBecomesCurrent()
         Dim eng As New Engine()
         eng.Profiles(1).ServerAddress = "layout-pc"
+        eng.CurrentProfile = eng.Profiles(1)
         eng.SaveConfiguration()
         Dim sf As StartForm = ShowStartForm()
         Assert.Equal({"VelvatorKolejka", "DDW serwer"}, sf.ProfilesListBox.Items.Cast(Of CfgProfile)().Select(Function(p) p.Name))
-        sf.ProfilesListBox.SelectedIndex = 1
+        Assert.Equal(1, sf.ProfilesListBox.SelectedIndex)
         Assert.Same(Engine.ActiveEngine.Profiles(1), Engine.ActiveEngine.CurrentProfile)
         Assert.Equal("DDW serwer layout-pc 12345 3", String.Join(" ", sf.NameTextBox.Text, sf.ServerTextBox.Text, sf.PortTextBox.Text, sf.GLTextBox.Text))
+        sf.ProfilesListBox.SelectedIndex = 0
+        Assert.Same(Engine.ActiveEngine.Profiles(0), Engine.ActiveEngine.CurrentProfile)
+        Assert.Equal("VelvatorKolejka", sf.NameTextBox.Text)
     End Sub
 
     <Fact>
