@@ -232,7 +232,8 @@ Public Class StartForm
     End Sub
 
     Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_Exit.Click
-        Application.Exit()
+        ' Application.Exit raises no Closed event, so closing the form is what saves the configuration.
+        Me.Close()
     End Sub
 
     Private Sub MenuItem_Start_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_Start.Click

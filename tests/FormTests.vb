@@ -113,10 +113,11 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub ClosingTheProfilesWindowSavesTheConfiguration()
+    Public Sub MenuExitSavesTheConfiguration()
         Dim sf As StartForm = ShowStartForm()
         sf.ProfilesListBox.SelectedIndex = 1
-        sf.Close()
+        sf.MenuItem_Exit.PerformClick()
+        Assert.True(sf.IsDisposed)
         Dim loaded As New Engine()
         loaded.LoadConfiguration()
         Assert.Equal("DDW serwer", loaded.CurrentProfile.Name)
