@@ -103,8 +103,8 @@ Public Class SrcpServer
                     If mode = "INFO" Then
                         SyncLock Locs
                             w.WriteLine(Reply("100 INFO " & Bus & " POWER " & If(PowerOn, "ON", "OFF")))
-                            For Each kv As KeyValuePair(Of Integer, String) In Locs
-                                w.WriteLine(Reply("100 INFO " & Bus & " GL " & kv.Key & " " & kv.Value))
+                            For Each addr As Integer In Locs.Keys
+                                w.WriteLine(Reply(GLInfo(addr)))
                             Next
                             InfoSessions.Add(w)
                         End SyncLock
@@ -166,12 +166,12 @@ Public Class SrcpServer
                     s(i) = CInt(s(i)).ToString()
                 Next
                 Locs(addr) = String.Join(" ", s, 4, s.Length - 4)
-                Broadcast("100 INFO " & Bus & " GL " & addr & " " & Locs(addr))
+                Broadcast(GLInfo(addr))
                 Return "200 OK"
             ElseIf verb = "INIT" AndAlso what = "GL" AndAlso s.Length = 8 Then
                 Dim addr As Integer = CInt(s(3))
                 Locs(addr) = "1 0 " & CInt(s(6)) & String.Concat(Enumerable.Repeat(" 0", CInt(s(7))))
-                Broadcast("100 INFO " & Bus & " GL " & addr & " " & Locs(addr))
+                Broadcast(GLInfo(addr))
                 Return "200 OK"
             ElseIf Velvator AndAlso verb = "GET" AndAlso what = "GL" AndAlso s.Length = 7 AndAlso s(4).ToUpper() = "PICTURE" Then
                 Dim addr As Integer = CInt(s(3))
@@ -200,6 +200,11 @@ Public Class SrcpServer
             sb.Append(" ").Append(hex.Substring(i, Math.Min(32, hex.Length - i)))
         Next
         Return sb.ToString()
+    End Function
+
+    ' The INFO line that reports a loc's state.
+    Private Function GLInfo(ByVal addr As Integer) As String
+        Return "100 INFO " & Bus & " GL " & addr & " " & Locs(addr)
     End Function
 
     Private Sub Broadcast(ByVal text As String)
