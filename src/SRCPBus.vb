@@ -39,6 +39,11 @@ Partial Class SRCPBus
         MainChannel.SendAndRead("GET " & Profile.BusNumber_GL & " DESCRIPTION", ans)
         Descr_Decode(ans)
 
+        ' The last server's locs don't belong to this one: the info channel's dump fills the list
+        ' again. Loc_List refuses Clear, so they are removed one by one.
+        Do While Engine.Locs.Count > 0
+            Engine.Locs.RemoveAt(0)
+        Loop
         InfoChannel = New InfoClass(Me)
         InfoChannel.Connect()
         InfoThread = New System.Threading.Thread(AddressOf InfoChannel.ThreadProc)

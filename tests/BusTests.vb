@@ -99,8 +99,23 @@ Public Class BusTests
 
         eng.Connect()
         Assert.Equal(Engine.ConnectStatuses.Connected, eng.ConnectStatus)
+        Assert.True(WaitFor(Function() eng.Locs.Count = 2))
         ServerSide(srv, "SET 1 GL 5 1 4 28 0 0 0 0 0")
         Assert.True(WaitFor(Function() FindLoc(5).Speed = 4))
+    End Sub
+
+    <Fact>
+    Public Sub ConnectingToAnotherServerListsOnlyItsLocs()
+        Dim eng As Engine = Connected(host)
+        eng.Disconnect()
+        Dim other As New Stubs.SrcpServer(1, False, 1, 2)
+        Try
+            eng.CurrentProfile.ServerPort = other.Start(0)
+            eng.Connect()
+            Assert.True(WaitFor(Function() String.Join(" ", eng.Locs.Select(Function(l) l.Address)) = "1 2"))
+        Finally
+            other.Stop()
+        End Try
     End Sub
 
     <Fact>
