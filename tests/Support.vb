@@ -28,17 +28,15 @@ Public Module Support
     Public ServerPort As Integer
 
     ''' <summary>
-    ''' The shared engine, disconnected, without the locs of an earlier test, on a new profile for
-    ''' 127.0.0.1 and the last server's port.
+    ''' The shared engine, disconnected, on a new profile for 127.0.0.1 and the last server's port.
+    ''' Its next Connect empties the locs of an earlier test.
     ''' </summary>
     Public Function FreshEngine() As Engine
         Dim eng As Engine = Engine.ActiveEngine
         eng.Disconnect()
-        ' Posts of the info thread that ended are still queued: they belong to the test before.
+        ' Posts of the info thread that ended are still queued: they belong to the test before, and
+        ' must not add its locs after the next Connect has emptied the list.
         Application.DoEvents()
-        Do While eng.Locs.Count > 0
-            eng.Locs.RemoveAt(0)
-        Loop
         Dim p As New CfgProfile()
         p.ServerAddress = "127.0.0.1"
         p.ServerPort = ServerPort
