@@ -434,6 +434,9 @@ Partial Class SRCPBus
         End Sub
 
         'Zamknięcie połączenia
+        ' The form thread's Disconnect and this thread's Finally may both get here at once: one at a
+        ' time closes the channel, and the other then finds it gone.
+        <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)>
         Public Sub Disconect()
             Konczymy = True
             If Not Kanal Is Nothing Then
