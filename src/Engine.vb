@@ -37,14 +37,14 @@ Public Class Engine
   Friend m_PowerOn As Boolean
   ''' <summary>
   ''' The setter only sends the request and leaves m_PowerOn unchanged. It sends nothing when the
-  ''' value already matches.
+  ''' value already matches or when not connected.
   ''' </summary>
   Public Property PowerOn() As Boolean
     Get
       Return m_PowerOn
     End Get
     Set(ByVal value As Boolean)
-      If m_PowerOn <> value Then
+      If m_PowerOn <> value AndAlso SRCPBus IsNot Nothing Then
         SRCPBus.SendPowerOn(value)
       End If
     End Set
@@ -156,7 +156,7 @@ Public Class Engine
       ' the exception is rethrown.
       Try
         ConnectStatus = ConnectStatuses.Disconnecting
-        SRCPBus.Disconnect()
+        If SRCPBus IsNot Nothing Then SRCPBus.Disconnect()
         SRCPBus = Nothing
       Finally
         ConnectStatus = ConnectStatuses.Disconnected

@@ -50,17 +50,16 @@ Public Class Loc
             ' does nothing.
             If ((Value Is Nothing) <> (m_Image Is Nothing)) Or (Value IsNot m_Image) Then
                 m_Image = Value
-                ' Clearing the picture marks it Absent without raising a change notification.
+                ' Clearing the picture marks it Absent, and any picture marks it Present.
                 If Value Is Nothing Then
                     m_ImageStatus = ImageStatuses.Absent
                 Else
-                    ' A notification is raised only when an existing picture is replaced; the
-                    ' first picture after Unknown or Absent changes the status silently.
-                    Dim WasPresent As Boolean
-                    WasPresent = (m_ImageStatus = ImageStatuses.Present)
                     m_ImageStatus = ImageStatuses.Present
-                    If WasPresent Then SetDirty()
                 End If
+                ' The list is told of every change. The picture comes from the server, so unlike
+                ' SetDirty this leaves LastUserChangeTime, and the server's GL lines still count.
+                m_WasChanges = True
+                If (Not m_Loc_List Is Nothing) AndAlso Not m_BlockChangesInfo Then m_Loc_List.OnItemChanged(Me)
             End If
         End Set
     End Property

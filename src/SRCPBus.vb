@@ -151,7 +151,7 @@ Partial Class SRCPBus
             Return False
         End If
 
-        If slowa.GetUpperBound(0) < 11 OrElse Not IsNumeric(slowa(9)) Then
+        If slowa.GetUpperBound(0) < 10 OrElse Not IsNumeric(slowa(9)) Then
             l.ImageStatus = Loc.ImageStatuses.Absent
             Return False
         End If
@@ -455,8 +455,9 @@ Partial Class SRCPBus
                     If Not Kanal.Read(ans, TcpChannel.AnswerPacket.INFO_BRAKPOLACZENIA) Then Exit Do
                     Bus.Info_DodajDoKolejki(ans)
                 Loop
-            Catch ex As Exception When Konczymy
-                ' Disconect closed the socket under the blocked Read, so the thread ends quietly.
+            Catch ex As Exception
+                ' Disconect closed the socket under the blocked Read, or the server reset the link:
+                ' the thread ends quietly, as on 699.
             Finally
                 Disconect()
             End Try

@@ -66,6 +66,9 @@ Public Class BusTests
             Assert.False(srv.PowerOn)
             Assert.True(WaitFor(Function() seen.Count = 2))
             Assert.Equal({True, False}, seen)
+            eng.Disconnect()
+            eng.PowerOn = True
+            Assert.False(srv.PowerOn)
         Finally
             RemoveHandler eng.OnPowerOnChangedEvent, h
         End Try
@@ -73,11 +76,21 @@ Public Class BusTests
 
     <Fact>
     Public Sub PicturesComeOnlyFromAServerThatAnnouncesTheExtension()
-        Connected(host)
+        Dim eng As Engine = Connected(host)
         Dim l As Loc = FindLoc(3)
+        Dim userChange As DateTime = l.LastUserChangeTime
+        Dim changes As Integer
+        Dim h As ComponentModel.ListChangedEventHandler = Sub(s, e) changes += 1
+        AddHandler eng.Locs.ListChanged, h
         l.ImageLoad(40, 20)
         Assert.Equal(Loc.ImageStatuses.Present, l.ImageStatus)
         Assert.Equal(New Size(40, 20), l.Image.Size)
+        Assert.Equal(1, changes)
+        Assert.Equal(userChange, l.LastUserChangeTime)
+        l.Image = Nothing
+        Assert.Equal(Loc.ImageStatuses.Absent, l.ImageStatus)
+        Assert.Equal(2, changes)
+        RemoveHandler eng.Locs.ListChanged, h
 
         Dim plain As Stubs.SrcpServer = StartServer(False)
         Try
@@ -116,6 +129,37 @@ Public Class BusTests
         Finally
             other.Stop()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AServerThatResetsTheInfoChannelLeavesTheProgramRunning()
+        ' Answers each line of the command and then the info handshake, and resets the info channel
+        ' while the info thread reads.
+        Dim fake As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        fake.Start()
+        Dim t As New Threading.Thread(
+            Sub()
+                For Each lines As Integer In {4, 3}
+                    Dim c As Net.Sockets.TcpClient = fake.AcceptTcpClient()
+                    Dim r As New IO.StreamReader(c.GetStream())
+                    Dim w As New IO.StreamWriter(c.GetStream()) With {.AutoFlush = True}
+                    w.WriteLine("fake")
+                    For i As Integer = 1 To lines
+                        r.ReadLine()
+                        w.WriteLine("0 200 OK")
+                    Next
+                    Threading.Thread.Sleep(200)
+                    If lines = 3 Then c.Client.LingerState = New Net.Sockets.LingerOption(True, 0) : c.Client.Close()
+                Next
+            End Sub)
+        t.Start()
+        Dim eng As Engine = FreshEngine()
+        eng.CurrentProfile.ServerPort = CType(fake.LocalEndpoint, Net.IPEndPoint).Port
+        eng.Connect()
+        t.Join()
+        WaitFor(Function() False, 300)
+        Assert.Equal(Engine.ConnectStatuses.Connected, eng.ConnectStatus)
+        fake.Stop()
     End Sub
 
     <Fact>
