@@ -116,8 +116,7 @@ Public Class CfgBus_List
 
 
     ' Unless IsInMoving, the name gets the first free numeric suffix, checked against every other
-    ' item. With "Bus" and "Bus2" present, a new "Bus" becomes "Bus3". dup stays True while no
-    ' other item holds the candidate.
+    ' item. With "Bus" and "Bus2" present, a new "Bus" becomes "Bus3".
     If Not IsInMoving Then
       Dim itmno As Integer
       Dim itmNameTry As String
@@ -129,16 +128,16 @@ Public Class CfgBus_List
           itmNameTry = itmName
         End If
 
-        Dim dup As Boolean = True
+        Dim unique As Boolean = True
         For Each itm As CfgBus In Me
           If itm IsNot item Then
             If itmNameTry = itm.Name Then
-              dup = False
+              unique = False
               Exit For
             End If
           End If
         Next
-        If dup Then
+        If unique Then
           Exit For
         End If
       Next

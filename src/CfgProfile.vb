@@ -240,16 +240,16 @@ Public Class CfgProfile_List
           itmNameTry = itmName
         End If
 
-        Dim dup As Boolean = True
+        Dim unique As Boolean = True
         For Each itm As CfgProfile In Me
           If itm IsNot item Then
             If itmNameTry = itm.Name Then
-              dup = False
+              unique = False
               Exit For
             End If
           End If
         Next
-        If dup Then
+        If unique Then
           Exit For
         End If
       Next

@@ -99,13 +99,13 @@ Public Class Loc
     End Property
 #End Region
 
-    Private m_DirectionStraight As Boolean = True
+    Private m_DirectionForward As Boolean = True
     Public Property DirectionForward() As Boolean
         Get
-            Return m_DirectionStraight
+            Return m_DirectionForward
         End Get
         Set(ByVal Value As Boolean)
-            If m_DirectionStraight <> Value Then m_DirectionStraight = Value : SetDirty()
+            If m_DirectionForward <> Value Then m_DirectionForward = Value : SetDirty()
         End Set
     End Property
 

@@ -10,7 +10,7 @@ Public Class LocsForm
     Public Sub New()
         InitializeComponent()
         ' KeyPreview is set in the designer, so this sees keys before the focused control.
-        AddHandler MyBase.KeyDown, AddressOf Form1_KeyDown
+        AddHandler MyBase.KeyDown, AddressOf LocsForm_KeyDown
         AddHandler Loc0Button.Click, AddressOf Loc0Button_Click
         AddHandler Loc1Button.Click, AddressOf Loc1Button_Click
         AddHandler Loc2Button.Click, AddressOf Loc2Button_Click
@@ -43,7 +43,7 @@ Public Class LocsForm
         End Try
     End Sub
 
-    Private Sub StartForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+    Private Sub LocsForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         ' Unsubscribes so that engine events after closing no longer reach this form.
         RemoveHandler Engine.ActiveEngine.Locs.ListChanged, AddressOf Loc_ListChanged
         RemoveHandler Engine.ActiveEngine.OnPowerOnChangedEvent, AddressOf OnPowerOnChanged
@@ -396,7 +396,7 @@ Public Class LocsForm
     ''' <summary>
     ''' Up and Down move the selection, Left and Right move the speed bar by one step.
     ''' </summary>
-    Private Sub Form1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+    Private Sub LocsForm_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
         Dim i As Int32
         Select Case e.KeyCode
             Case Keys.Up, Keys.Down

@@ -2,7 +2,7 @@ Partial Public Class LocsForm2
 
     Public Sub New()
         InitializeComponent()
-        AddHandler Me.KeyDown, AddressOf Form1_KeyDown
+        AddHandler Me.KeyDown, AddressOf LocsForm_KeyDown
         AddHandler Loc0Button.Click, AddressOf Loc0Button_Click
         AddHandler Loc1Button.Click, AddressOf Loc1Button_Click
         AddHandler Loc2Button.Click, AddressOf Loc2Button_Click
@@ -48,7 +48,7 @@ Partial Public Class LocsForm2
     ''' Detaches the handlers added in LocsForm_Load, so the engine's list and power events no
     ''' longer call into this closed form.
     ''' </summary>
-    Private Sub StartForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+    Private Sub LocsForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         RemoveHandler Engine.ActiveEngine.Locs.ListChanged, AddressOf Loc_ListChanged
         RemoveHandler Engine.ActiveEngine.OnPowerOnChangedEvent, AddressOf OnPowerOnChanged
     End Sub
@@ -416,7 +416,7 @@ Partial Public Class LocsForm2
     ''' <summary>
     ''' Left and Right show the previous and next loc, Up and Down change the speed by one step.
     ''' </summary>
-    Private Sub Form1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+    Private Sub LocsForm_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
         Select Case e.KeyCode
             Case Keys.Left
                 LocPrev_Button_Click(sender, e)

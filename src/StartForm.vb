@@ -231,7 +231,7 @@ Public Class StartForm
         End Try
     End Sub
 
-    Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_Exit.Click
+    Private Sub MenuItem_Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_Exit.Click
         ' Application.Exit raises no Closed event, so closing the form is what saves the configuration.
         Me.Close()
     End Sub
