@@ -48,7 +48,7 @@ Public Class Loc
         Set(ByVal Value As Image)
             ' Only a different object reference counts as a change; assigning the same image again
             ' does nothing.
-            If ((Value Is Nothing) <> (m_Image Is Nothing)) Or (Value IsNot m_Image) Then
+            If Value IsNot m_Image Then
                 m_Image = Value
                 ' Clearing the picture marks it Absent, and any picture marks it Present.
                 If Value Is Nothing Then

@@ -22,8 +22,6 @@ Public Class LocsForm
         AddHandler Loc5Button.Click, AddressOf Loc5Button_Click
     End Sub
 
-    ' --- form sync --- ---
-
     Private Sub LocsForm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         Engine.ActiveForm = Me
     End Sub
@@ -57,8 +55,6 @@ Public Class LocsForm
         AddHandler Engine.ActiveEngine.Locs.ListChanged, AddressOf Loc_ListChanged
         AddHandler Engine.ActiveEngine.OnPowerOnChangedEvent, AddressOf OnPowerOnChanged
     End Sub
-
-    ' --- gain list --- ---
 
     Private Sub Loc_ListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs)
         Dim l As Loc

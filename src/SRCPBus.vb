@@ -176,10 +176,6 @@ Partial Class SRCPBus
             ' An odd-length word cannot split into whole bytes.
             If Len(s) Mod 2 <> 0 Then Throw New ApplicationException("Wrong number of bytes in packet: " & slowa(k))
 
-            Dim A1 As Integer = Asc("A")
-            Dim SmallA As Integer = Asc("a")
-            Dim zer As Integer = Asc("0")
-
             For j As Integer = 0 To s.Length - 1 Step 2
                 ' Each pair is parsed as base 16, so "1A" becomes 26; a non-hex character throws
                 ' FormatException.
@@ -341,7 +337,7 @@ Partial Class SRCPBus
             ' ReadLine returns Nothing at end of stream, and Nothing equals "" here, so a closed
             ' connection becomes code 699.
             If s = "" Then
-                BufOdp = New AnswerPacket("No connection!", 699)
+                BufOdp = New AnswerPacket("No connection!", AnswerPacket.INFO_BRAKPOLACZENIA)
             Else
                 Dim Ok As Boolean = False
 
